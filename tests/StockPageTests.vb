@@ -150,20 +150,17 @@ Public Class StockPageTests
             browser.Open(Page & "&LangID=" & lang)
             Dim link As String = Regex.Match(Search(browser, "btnSearch"), "window.open\( '\.\./Inventory/(StockCardDetail\.aspx\?MaterialID=1&[^']*)'").Groups(1).Value
             Dim html As String = browser.Open(WebUtility.HtmlDecode(link).Replace("\u0026", "&"))
-            Assert.Contains("M001 หมู", html)
             Dim rows As String() = Regex.Matches(html, "<tr>(.*?)</tr>").Select(Function(m) Regex.Replace(m.Groups(1).Value, "<[^>]*>", "|")).ToArray()
-            If lang = "1" Then
-                Assert.Equal("|Date||Inventory||Document type||In||Out||Balance|", rows(0))
-                Assert.Equal("|Opening stock||90.00|", rows(1))
-                Assert.Equal("|02/01/" & Now.Year & "||คลังกลาง||รับสินค้า||50.00||0.00||140.00|", rows(2))
-            Else
-                Assert.Equal("|ยอดยกมา||90.00|", rows(1))
-                Assert.Equal("|01/02/" & Now.Year & "||คลังกลาง||รับสินค้า||50.00||0.00||140.00|", rows(2))
-            End If
-            Assert.Equal("|10/02/2026||ครัว||โอนออก||0.00||10.00||130.00|".Replace("10/02/2026", If(lang = "1", "02/10/", "10/02/") & Now.Year), rows(3))
-            Assert.EndsWith("||25.00||100.00|", rows(5))
+            Dim dayMonth As String() = If(lang = "1", {"02/01/", "02/10/"}, {"01/02/", "10/02/"})
+            Assert.Contains("M001 หมู", html)
+            Assert.Equal(If(lang = "1", "|Date||Inventory||Document type||In||Out||Balance|", "|วันที่||คลังสินค้า||ประเภทเอกสาร||รับ||จ่าย||คงเหลือ|"), rows(0))
+            Assert.Equal(If(lang = "1", "|Opening stock||90.00|", "|ยอดยกมา||90.00|"), rows(1))
+            Assert.Equal("|" & dayMonth(0) & Now.Year & "||คลังกลาง||รับสินค้า||50.00||0.00||140.00|", rows(2))
+            Assert.Equal("|" & dayMonth(1) & Now.Year & "||ครัว||โอนออก||0.00||10.00||130.00|", rows(3))
+            Assert.EndsWith("||0.00||5.00||125.00|", rows(4))
+            Assert.EndsWith("||0.00||25.00||100.00|", rows(5))
+            Assert.Equal(If(lang = "1", "|Closing stock||100.00|", "|คงเหลือ||100.00|"), rows(6))
             Assert.Equal(7, rows.Length)
-            Assert.EndsWith("|100.00|", rows(6))
         Next
     End Sub
 End Class

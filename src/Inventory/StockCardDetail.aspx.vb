@@ -1,11 +1,3 @@
-Imports System.Data
-Imports System.Text
-Imports System.Web
-Imports MySql.Data.MySqlClient
-
-Imports POSInventoryStockCardModule
-Imports pRoMiSeLanguage
-
 ' The detail window that a material code of the stock card opens: its documents between the dates, in the ticked inventories.
 Partial Class Inventory_StockCardDetail
     Inherits System.Web.UI.Page
@@ -22,18 +14,18 @@ Partial Class Inventory_StockCardDetail
         xUtilsFunc.FormatParam(formatObject, langID, objCnn)
 
         Dim pPath As String = Request.PhysicalApplicationPath & "\Resources\Language02.xml"
-        Dim ListLabel As List(Of Language_Data) = pRoMiSeLanguage.pRoMiSeLanguage.ListLangInfo(10013, 1, -1, langID, pPath)
-        Dim ListHeader As List(Of Language_Data) = pRoMiSeLanguage.pRoMiSeLanguage.ListLangInfo(10013, 2, -1, langID, pPath)
+        Dim ListLabel As List(Of pRoMiSeLanguage.Language_Data) = pRoMiSeLanguage.pRoMiSeLanguage.ListLangInfo(10013, 1, -1, langID, pPath)
+        Dim ListHeader As List(Of pRoMiSeLanguage.Language_Data) = pRoMiSeLanguage.pRoMiSeLanguage.ListLangInfo(10013, 2, -1, langID, pPath)
         lbTitle.Text = ListLabel(0).Lang
-        lbMaterial.Text = HttpUtility.HtmlEncode(Request.QueryString("MaterialCode") & " " & Request.QueryString("MaterialName"))
+        lbMaterial.Text = System.Web.HttpUtility.HtmlEncode(Request.QueryString("MaterialCode") & " " & Request.QueryString("MaterialName"))
 
         Dim dtStockCard As DataTable
         Dim xError As String = ""
-        Dim sb As New StringBuilder()
+        Dim sb As New System.Text.StringBuilder()
         Try
             Dim dateFrom As Date = New Date(QueryNumber("fromYear", 0), QueryNumber("fromMonth", 0), QueryNumber("fromDay", 0))
             Dim dateTo As Date = New Date(QueryNumber("toYear", 0), QueryNumber("toMonth", 0), QueryNumber("toDay", 0))
-            dtStockCard = StockCardModule.StockCardViewDocument(objDB, objCnn, QueryNumber("MaterialID", 0), Request.QueryString("groupInvID"), dateFrom, dateTo, xError)
+            dtStockCard = POSInventoryStockCardModule.StockCardModule.StockCardViewDocument(objDB, objCnn, QueryNumber("MaterialID", 0), Request.QueryString("groupInvID"), dateFrom, dateTo, xError)
 
             sb.Append("<table class=""adminlist""><thead><tr>")
             For i As Integer = 0 To ListHeader.Count - 1
@@ -53,7 +45,7 @@ Partial Class Inventory_StockCardDetail
             sb.Append("</tbody></table>")
             responseText.InnerHtml = sb.ToString()
         Catch ex As Exception
-            responseText.InnerHtml = HttpUtility.HtmlEncode(xError)
+            responseText.InnerHtml = System.Web.HttpUtility.HtmlEncode(xError)
         End Try
     End Sub
 

@@ -86,8 +86,10 @@ Namespace POSInventoryStockCardModule
                 Dim dtMaterial As DataTable = objDB.List(xSQL, objCnn, xParams.ToArray())
                 Dim dtStockData As DataTable = dtMaterial.Clone()
                 Dim drHead As DataRow
+                Dim newGroup As Boolean
                 For i As Integer = 0 To dtMaterial.Rows.Count - 1
-                    If i = 0 OrElse dtMaterial.Rows(i)("MaterialGroupID") <> dtMaterial.Rows(i - 1)("MaterialGroupID") Then
+                    newGroup = i = 0 OrElse dtMaterial.Rows(i)("MaterialGroupID") <> dtMaterial.Rows(i - 1)("MaterialGroupID")
+                    If newGroup Then
                         drHead = dtStockData.NewRow()
                         drHead("MaterialID") = -1
                         drHead("MaterialDeptID") = -1
@@ -95,7 +97,7 @@ Namespace POSInventoryStockCardModule
                         drHead("UnitName") = ""
                         dtStockData.Rows.Add(drHead)
                     End If
-                    If i = 0 OrElse dtMaterial.Rows(i)("MaterialGroupID") <> dtMaterial.Rows(i - 1)("MaterialGroupID") OrElse dtMaterial.Rows(i)("MaterialDeptID") <> dtMaterial.Rows(i - 1)("MaterialDeptID") Then
+                    If newGroup OrElse dtMaterial.Rows(i)("MaterialDeptID") <> dtMaterial.Rows(i - 1)("MaterialDeptID") Then
                         drHead = dtStockData.NewRow()
                         drHead("MaterialID") = -1
                         drHead("MaterialDeptID") = dtMaterial.Rows(i)("MaterialDeptID")

@@ -9,7 +9,7 @@ Namespace POSMySQL.POSControl
     Public Class UtilityFunction
 
         ' Rows of LangID 0 hold for every language.
-        Public Sub FormatParam(ByRef formatObject As FormatClass, ByVal langID As Integer, ByVal objCnn As MySqlConnection)
+        Public Sub FormatParam(ByVal formatObject As FormatClass, ByVal langID As Integer, ByVal objCnn As MySqlConnection)
             Dim objData As DataTable = New CDBUtil().List("SELECT PropertyName, PropertyValue FROM ProgramProperty WHERE PropertyName IN ('DateFormat', 'NumberFormat') AND LangID IN (0, @LangID) ORDER BY LangID", _
                                                           objCnn, New MySqlParameter("@LangID", langID))
             For i As Integer = 0 To objData.Rows.Count - 1
