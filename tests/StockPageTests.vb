@@ -68,7 +68,7 @@ Public Class StockPageTests
         browser.Open(Page & "&LangID=1")
         Dim html As String = Search(browser, "btnSearch")
         Assert.Equal("Group :อาหาร|Dept :เนื้อสัตว์|M001|M002|Dept :ผัก|V001|Group :เครื่องดื่ม|Dept :กาแฟ|D001", Browser.Rows(html))
-        Assert.Contains(">Opening stock</th><th style=""width:5%;"">Received</th>", html)
+        Assert.Contains(">Code</th><th nowrap=""nowrap"" style=""width:15%;"">Material</th><th style=""width:5%;"">Opening stock</th><th style=""width:5%;"">Received</th>", html)
         ' before February 100 + 20 - 30; in it +50 -10 -25 -5; March and inventory 3 stay out
         Assert.Equal({"1.", "M001", "หมู", "90.00", "50.00", "0.00", "10.00", "25.00", "-5.00", "100.00", "kg"}, Browser.Cells(html, "M001"))
         Assert.Equal({"1.", "D001", "กาแฟคั่ว", "0.00", "0.00", "12.00", "0.00", "0.00", "0.00", "12.00", "bag"}, Browser.Cells(html, "D001"))
