@@ -56,8 +56,10 @@ Public Class StockPageTests
     <Fact>
     Sub InventoriesAreThoseOfTheStaffRoleWithInvenIDTicked()
         Dim boxes As String = "name=""chk"" value=""(\d+)"" ?(checked)?"
-        Dim role1 = Regex.Matches(New Browser().Open(Page), boxes).Select(Function(m) m.Groups(1).Value & m.Groups(2).Value)
+        Dim html As String = New Browser().Open(Page)
+        Dim role1 = Regex.Matches(html, boxes).Select(Function(m) m.Groups(1).Value & m.Groups(2).Value)
         Assert.Equal({"1checked", "2", "3"}, role1)
+        Assert.Contains("<span>บาร์ &lt;ชั้น 2&gt;</span>", html)
         Dim role2 = Regex.Matches(New Browser().Open("stock.aspx?InvenID=3&StaffID=2&StaffRoleID=2"), boxes).Select(Function(m) m.Groups(1).Value & m.Groups(2).Value)
         Assert.Equal({"2", "3checked"}, role2)
     End Sub
@@ -71,6 +73,7 @@ Public Class StockPageTests
         Assert.Contains(">Code</th><th nowrap=""nowrap"" style=""width:15%;"">Material</th><th style=""width:5%;"">Opening stock</th><th style=""width:5%;"">Received</th>", html)
         ' before February 100 + 20 - 30; in it +50 -10 -25 -5; March and inventory 3 stay out
         Assert.Equal({"1.", "M001", "หมู", "90.00", "50.00", "0.00", "10.00", "25.00", "-5.00", "100.00", "kg"}, Browser.Cells(html, "M001"))
+        Assert.Equal("ผักกาด <ห่อ>", WebUtility.HtmlDecode(Browser.Cells(html, "V001")(2)))
         Assert.Equal({"1.", "D001", "กาแฟคั่ว", "0.00", "0.00", "12.00", "0.00", "0.00", "0.00", "12.00", "bag"}, Browser.Cells(html, "D001"))
         Assert.Contains("StockCardDetail.aspx?MaterialID=1&amp;", html)
         Assert.Contains("checked=""checked""", Regex.Match(html, "value=""2"" [^>]*>").Value)

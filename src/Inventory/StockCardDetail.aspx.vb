@@ -35,7 +35,7 @@ Partial Class Inventory_StockCardDetail
             sb.Append("<tr><td colspan=""5"">" & ListLabel(1).Lang & "</td><td>" & dtStockCard.Rows(0)("Balance") & "</td></tr>")
             For i As Integer = 1 To dtStockCard.Rows.Count - 1
                 sb.Append("<tr><td>" & Format(dtStockCard.Rows(i)("DocumentDate"), formatObject.DateFormat) & "</td>")
-                sb.Append("<td>" & dtStockCard.Rows(i)("ProductLevelName") & "</td>")
+                sb.Append("<td>" & System.Web.HttpUtility.HtmlEncode(dtStockCard.Rows(i)("ProductLevelName")) & "</td>")
                 sb.Append("<td>" & dtStockCard.Rows(i)("DocumentTypeName") & "</td>")
                 sb.Append("<td>" & dtStockCard.Rows(i)("AmountIn") & "</td>")
                 sb.Append("<td>" & dtStockCard.Rows(i)("AmountOut") & "</td>")
@@ -45,7 +45,7 @@ Partial Class Inventory_StockCardDetail
             sb.Append("</tbody></table>")
             responseText.InnerHtml = sb.ToString()
         Catch ex As Exception
-            responseText.InnerHtml = System.Web.HttpUtility.HtmlEncode(xError)
+            responseText.InnerHtml = System.Web.HttpUtility.HtmlEncode(If(xError <> "", xError, ex.Message))
         End Try
     End Sub
 

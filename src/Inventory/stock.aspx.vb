@@ -326,7 +326,7 @@ Partial Class Inventory_Stock
                 Next
                 strList += "<tr>"
                 strList += "<td><input type=""checkbox"" id=""cb" & i & """ class=""chks_12"" name=""chk"" value=""" & listShopLV(i).ProductLevelID & """ " & checked & "></td>"
-                strList += "<td><span>" & listShopLV(i).ProductLevelName & "</span></td>"
+                strList += "<td><span>" & HttpUtility.HtmlEncode(listShopLV(i).ProductLevelName) & "</span></td>"
                 strList += "</tr>"
             Next
         End If
@@ -512,12 +512,12 @@ Partial Class Inventory_Stock
                     'New Material_Grouik_ Dropdown
                     'In gp_report_material_grouping_processing
                     subGroup = 0
-                    sb.Append("<td style=""text-align:left;""  colspan=""" & colspan + 3 & """><b>Group :" & dtStockData.Rows(i)("MaterialGroupName") & "</b></td>")
+                    sb.Append("<td style=""text-align:left;""  colspan=""" & colspan + 3 & """><b>Group :" & HttpUtility.HtmlEncode(dtStockData.Rows(i)("MaterialGroupName")) & "</b></td>")
                 ElseIf (dtStockData.Rows(i)("MaterialDeptID") <> -1 And dtStockData.Rows(i)("MaterialID") = -1) Then
                     'New Material_Grouik_ Dropdown
                     'In gp_report_material_grouping_processing
                     subGroup = 0
-                    sb.Append("<td style=""text-align:left;"" colspan=""" & colspan + 3 & """><b>Dept :" & dtStockData.Rows(i)("MaterialDeptName") & "</b></td>")
+                    sb.Append("<td style=""text-align:left;"" colspan=""" & colspan + 3 & """><b>Dept :" & HttpUtility.HtmlEncode(dtStockData.Rows(i)("MaterialDeptName")) & "</b></td>")
                 Else
                     'End 20140929 JIRA POS-544
                     Dim detailUrl As String = "../Inventory/StockCardDetail.aspx?MaterialID=" & HttpUtility.UrlEncode(Convert.ToString(dtStockData.Rows(i)("MaterialID"))) & _
@@ -535,14 +535,14 @@ Partial Class Inventory_Stock
                     sb.Append("<td style=""text-align:center;"">" & subGroup & ".</td>")
 
                     If (optionGenData = 1) Then
-                        sb.Append("<td style=""text-align:left;""><a href=""#"" " & lblProductLevelName & " >" & dtStockData.Rows(i)("MaterialCode") & "</a></td>")
+                        sb.Append("<td style=""text-align:left;""><a href=""#"" " & lblProductLevelName & " >" & HttpUtility.HtmlEncode(dtStockData.Rows(i)("MaterialCode")) & "</a></td>")
                     Else
-                        sb.Append("<td style=""text-align:left;"">" & dtStockData.Rows(i)("MaterialCode") & "</td>")
+                        sb.Append("<td style=""text-align:left;"">" & HttpUtility.HtmlEncode(dtStockData.Rows(i)("MaterialCode")) & "</td>")
                     End If
 
 
 
-                    sb.Append("<td style=""text-align:left;"">" & dtStockData.Rows(i)("MaterialName").ToString.Replace(Chr(34), "") & "</td>")
+                    sb.Append("<td style=""text-align:left;"">" & HttpUtility.HtmlEncode(dtStockData.Rows(i)("MaterialName").ToString.Replace(Chr(34), "")) & "</td>")
 
                     For j As Integer = 0 To dtStockColumns.Rows.Count - 1
                         sb.Append("<td style=""text-align:center;"" title=""" & dtStockColumns.Rows(j)("" & ColumnGroupDesc & "") & """>" & dtStockData.Rows(i)(dtStockColumns.Rows(j)("ColumnName")) & "</td>")
@@ -551,7 +551,7 @@ Partial Class Inventory_Stock
 
 
 
-                sb.Append("<td style=""text-align:left;"">" & dtStockData.Rows(i)("UnitName") & "</td>")
+                sb.Append("<td style=""text-align:left;"">" & HttpUtility.HtmlEncode(dtStockData.Rows(i)("UnitName")) & "</td>")
                 sb.Append("</tr>")
                 subGroup += 1
             Next
@@ -629,7 +629,7 @@ Partial Class Inventory_Stock
             PrepareColumns(dtStockColumns, dtStockData, langId, materialHasMovement, groupOfInvId, dayFrom, monthFrom, yearFrom, dayTo, monthTo, yearTo, materialGroupId, materialDeptId, materialCode, xError, 1)
 
         Catch ex As Exception
-
+            msgResponse.Text = HttpUtility.HtmlEncode(If(xError <> "", xError, ex.Message))
         End Try
 
     End Sub
@@ -655,7 +655,8 @@ Partial Class Inventory_Stock
             PrepareColumns(dtStockColumns, dtStockData, langId, materialHasMovement, groupOfInvId, dayFrom, monthFrom, yearFrom, dayTo, monthTo, yearTo, materialGroupId, materialDeptId, materialCode, xError, 0)
 
         Catch ex As Exception
-
+            msgResponse.Text = HttpUtility.HtmlEncode(If(xError <> "", xError, ex.Message))
+            Exit Sub
         End Try
 
         fileName = "StockCard_" & DateTime.Now.ToString("ddMMyyHHmmss")
