@@ -4,20 +4,9 @@ Namespace POSInventoryPOROModule
     Public Class Document_Data
     End Class
 
-    ' The inventory documents' module, made with the page's connection, staff, inventory and language.
+    ' The inventory documents' module, made with the page's connection, staff, inventory and language; the stock page calls nothing on it.
     Public Class POSInventoryPOROModule
-        Private objDB As POSMySQL.POSControl.CDBUtil
-        Private objCnn As MySqlConnection
-        Private staffID As Integer
-        Private invID As Integer
-        Private langID As Integer
-
         Public Sub New(ByVal objDB As POSMySQL.POSControl.CDBUtil, ByVal objCnn As MySqlConnection, ByVal staffID As Integer, ByVal invID As Integer, ByVal langID As Integer)
-            Me.objDB = objDB
-            Me.objCnn = objCnn
-            Me.staffID = staffID
-            Me.invID = invID
-            Me.langID = langID
         End Sub
     End Class
 
