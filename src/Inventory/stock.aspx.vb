@@ -441,7 +441,7 @@ Partial Class Inventory_Stock
         Dim LastShowRecord As Integer = 0
         Dim configPageSize As Integer = 5000
         Dim ColumnGroupDesc As String = "ColumnGroupName"
-        Dim lblProductLevelName As String = ""
+        Dim detailOnClick As String = ""
         Dim ListOfLink As String = ""
         Dim x As Integer
         Dim sb As New StringBuilder()
@@ -531,11 +531,11 @@ Partial Class Inventory_Stock
                             "&groupInvID=" & HttpUtility.UrlEncode(Request.Form("chk")) & _
                             "&MaterialCode=" & HttpUtility.UrlEncode(Convert.ToString(dtStockData.Rows(i)("MaterialCode"))) & _
                             "&MaterialName=" & HttpUtility.UrlEncode(Convert.ToString(dtStockData.Rows(i)("MaterialName"))) & pms_url
-                    lblProductLevelName = "onclick=""JavaScript: newWindow = window.open( '" & HttpUtility.HtmlAttributeEncode(HttpUtility.JavaScriptStringEncode(detailUrl)) & "', '', 'width=800,height=600,toolbar=0,location=0,directories=0,status=0,menuBar=0,scrollBars=1,resizable=1' ); newWindow.focus()"""
+                    detailOnClick = "onclick=""JavaScript: newWindow = window.open( '" & HttpUtility.HtmlAttributeEncode(HttpUtility.JavaScriptStringEncode(detailUrl)) & "', '', 'width=800,height=600,toolbar=0,location=0,directories=0,status=0,menuBar=0,scrollBars=1,resizable=1' ); newWindow.focus()"""
                     sb.Append("<td style=""text-align:center;"">" & subGroup & ".</td>")
 
                     If (optionGenData = 1) Then
-                        sb.Append("<td style=""text-align:left;""><a href=""#"" " & lblProductLevelName & " >" & HttpUtility.HtmlEncode(dtStockData.Rows(i)("MaterialCode")) & "</a></td>")
+                        sb.Append("<td style=""text-align:left;""><a href=""#"" " & detailOnClick & " >" & HttpUtility.HtmlEncode(dtStockData.Rows(i)("MaterialCode")) & "</a></td>")
                     Else
                         sb.Append("<td style=""text-align:left;"">" & HttpUtility.HtmlEncode(dtStockData.Rows(i)("MaterialCode")) & "</td>")
                     End If
