@@ -469,7 +469,7 @@ Partial Class Inventory_Stock
         sb.Append("<th nowrap=""nowrap"" style=""width:15%;"">" & lh2.Text & "</th>")
 
         For i = 0 To dtStockColumns.Rows.Count - 1
-            sb.Append("<th style=""width:5%;"">" & dtStockColumns.Rows(i)("" & ColumnGroupDesc & "") & "</th>")
+            sb.Append("<th style=""width:5%;"">" & dtStockColumns.Rows(i)(ColumnGroupDesc) & "</th>")
             colspan += 1
         Next
 
@@ -481,19 +481,19 @@ Partial Class Inventory_Stock
 
         '------------- calculate page number ----------------------
         StockCount = dtStockData.Rows.Count
-        pageNumber = CInt(Convert.ToDouble(String.Format("{0:N}", Math.Ceiling(StockCount / configPageSize))))
+        pageNumber = CInt(Math.Ceiling(StockCount / configPageSize))
 
         If (CurPage > pageNumber) Then
             CurPage = pageNumber
-            Offset = (pageNumber - 1) * Convert.ToInt32(configPageSize)
+            Offset = (pageNumber - 1) * configPageSize
         Else
-            Offset = (CurPage - 1) * Convert.ToInt32(configPageSize)
+            Offset = (CurPage - 1) * configPageSize
         End If
 
         If (CurPage = pageNumber) Then
-            LastShowRecord = (Convert.ToInt32(StockCount) - 1)
+            LastShowRecord = (StockCount - 1)
         Else
-            LastShowRecord = Offset + (Convert.ToInt32(configPageSize) - 1)
+            LastShowRecord = Offset + (configPageSize - 1)
         End If
 
         subGroup = 0
@@ -545,7 +545,7 @@ Partial Class Inventory_Stock
                     sb.Append("<td style=""text-align:left;"">" & HttpUtility.HtmlEncode(dtStockData.Rows(i)("MaterialName").ToString.Replace(Chr(34), "")) & "</td>")
 
                     For j As Integer = 0 To dtStockColumns.Rows.Count - 1
-                        sb.Append("<td style=""text-align:center;"" title=""" & dtStockColumns.Rows(j)("" & ColumnGroupDesc & "") & """>" & dtStockData.Rows(i)(dtStockColumns.Rows(j)("ColumnName")) & "</td>")
+                        sb.Append("<td style=""text-align:center;"" title=""" & dtStockColumns.Rows(j)(ColumnGroupDesc) & """>" & dtStockData.Rows(i)(dtStockColumns.Rows(j)("ColumnName")) & "</td>")
                     Next
                 End If
 
@@ -667,7 +667,7 @@ Partial Class Inventory_Stock
         context.Response.ContentEncoding = System.Text.Encoding.GetEncoding("utf-8")
 
         context.Response.AppendHeader("Content-Disposition", "attachment; filename=" & fileName & ".xls")
-        context.Response.Write(xError.ToString())
+        context.Response.Write(xError)
         context.Response.End()
 
     End Sub
